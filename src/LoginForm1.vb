@@ -150,6 +150,7 @@ Partial Public Class LoginForm1
                 ' Aggregate the response 'til a terminator is found.
                 While (apprunning = 1)
                     Dim bytes As Int32 = stream.Read(data, 0, data.Length)
+                    If bytes = 0 Then Exit While
                     responseData = System.Text.Encoding.Default.GetString(data, 0, bytes)
                     responseData = responseData.Replace("œ", "£")
 
@@ -193,6 +194,7 @@ Partial Public Class LoginForm1
                                 apprunning = 3
                                 SetText("ICR Terminal Requires a password." & vbNewLine)
                                 MsgBox("ICR Terminal requires a password. Please enter correct password in password box", MsgBoxStyle.Critical, "Password Error on EPOS Terminal")
+                                Exit Do
                             Else
                                 If tmpresp.Length() > 20 Then
                                     SetText(tmpresp & ControlChars.Cr & ControlChars.Lf)
