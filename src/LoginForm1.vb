@@ -24,6 +24,7 @@ Partial Public Class LoginForm1
         Else
             apprunning = 2
             BackgroundProcess.[Abort]()
+            Do While BackgroundProcess.IsAlive : Application.DoEvents() : Loop
         End If
 
         OK.Text = "&Start Monitor"

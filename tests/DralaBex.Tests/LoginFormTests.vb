@@ -74,10 +74,9 @@ Public Class LoginFormTests
         Return GetType(DralaBex.LoginForm1).GetField("BackgroundProcess", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form)
     End Function
 
-    'Exits as the user does, and pumps messages as the program does until monitoring has ended
+    'Exits as the user does, whether the window shows or not
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Form.IsDisposed Then Raise(Form.Cancel, "OnClick", EventArgs.Empty)
-        If Monitor() IsNot Nothing Then WaitFor(Function() Not Monitor().IsAlive)
         Form.Dispose()
         If Till IsNot Nothing Then Till.Stop()
         Closer.Dispose()
@@ -213,10 +212,7 @@ Public Class LoginFormTests
 
         Form.OK.PerformClick()
         Assert.Equal("&Start Monitor", Form.OK.Text)
-        Till.AddJournalLine("1 COFFEE              2.10")
-        Threading.Thread.Sleep(500)
-        Application.DoEvents()
-        Assert.DoesNotContain("COFFEE", Form.LiveData.Text)
+        Assert.False(Monitor().IsAlive)
     End Sub
 
     <Fact>
@@ -270,7 +266,7 @@ Public Class LoginFormTests
                         Do While listener.Available > 0
                             datagram = Encoding.ASCII.GetString(listener.Receive(Nothing))
                         Loop
-                        Return datagram.Contains("12.50" & vbCrLf)
+                        Return datagram.EndsWith("CHECK VAL      12.50" & vbCrLf)
                     End Function)
             Assert.Equal("TILL1" & "1 CHEESE BURGER 5.99" & "1 CHEESE BURGER DELU" & "CHECK VAL     $12.50" & "CHECK VAL      12.50" & vbCrLf, datagram)
         End Using
@@ -282,6 +278,6 @@ Public Class LoginFormTests
         StartMonitoring()
         Form.Cancel.PerformClick()
         Assert.True(Form.IsDisposed)
-        WaitFor(Function() Not Monitor().IsAlive)
+        Assert.False(Monitor().IsAlive)
     End Sub
 End Class
