@@ -152,7 +152,7 @@ Partial Public Class LoginForm1
                 While (apprunning = 1)
                     Dim bytes As Int32 = stream.Read(data, 0, data.Length)
                     If bytes = 0 Then Exit While
-                    responseData = System.Text.Encoding.Default.GetString(data, 0, bytes)
+                    responseData = responseData & System.Text.Encoding.Default.GetString(data, 0, bytes)
                     responseData = responseData.Replace("œ", "£")
 
                     ' Find the first occurence of the terminator.
@@ -162,7 +162,7 @@ Partial Public Class LoginForm1
                         index = responseData.Length()
                     End If
 
-                    Do While index > 0
+                    Do While index < responseData.Length()
 
                         Dim tmpresp As [String] = responseData.Substring(0, index)
 
@@ -219,11 +219,11 @@ Partial Public Class LoginForm1
                 SetText("Connection Lost" & ControlChars.Cr & ControlChars.Lf)
             Catch e As SocketException
                 SetText("Connection Lost" & ControlChars.Cr & ControlChars.Lf)
+            Finally
+                ' Close the connection.
+                stream.Close()
+                client.Close()
             End Try
-
-            ' Close the connection.
-            stream.Close()
-            client.Close()
 
         Catch e As Exception
             SetText("Till Disconnection - Probably Turned OFF" & ControlChars.Cr & ControlChars.Lf)
@@ -234,7 +234,7 @@ Partial Public Class LoginForm1
 
         Dim DVRDATA As String = StripENDspace(mydata)
 
-        If DitchCurrency.Checked = True Then
+        If DitchCurrency.Checked = True AndAlso CurrSymbol.Text <> "" Then
             DVRDATA = DVRDATA.Replace(CurrSymbol.Text, "")
         End If
 
@@ -322,17 +322,17 @@ Partial Public Class LoginForm1
                 TXDESC = StripGETfirst(DVRDATA)
                 TXPRICE = StripGETendchrs(DVRDATA)
                 DVRDATA = StripENDspace(DVRDATA.Replace(TXPRICE, ""))
-                DVRDATA = StripSTARTspace(DVRDATA.Substring(TXDESC.Length))
+                DVRDATA = StripSTARTspace(Mid(DVRDATA, TXDESC.Length + 1))
                 LINECOMB = StripENDjoin(TXDESC + " " + DVRDATA, TXPRICE)
                 If LINECOMB.Length > 20 Then
                     If PriceFavours.Checked = True Then
                         LINECOMB = TXDESC + " " + DVRDATA
-                        Do While LINECOMB.Length > 20
+                        Do While LINECOMB.Length > 20 AndAlso DVRDATA <> ""
                             DVRDATA = DVRDATA.Substring(0, DVRDATA.Length - 1)
                             LINECOMB = TXDESC + " " + DVRDATA
                         Loop
                     Else
-                        Do While LINECOMB.Length > 20
+                        Do While LINECOMB.Length > 20 AndAlso DVRDATA <> ""
                             DVRDATA = DVRDATA.Substring(0, DVRDATA.Length - 1)
                             LINECOMB = StripENDjoin(TXDESC + " " + DVRDATA, TXPRICE)
                         Loop
@@ -758,8 +758,10 @@ Partial Public Class LoginForm1
 
         Dim bytFont() As Byte = My.Resources.Erika_Type
         Dim fontCol As New System.Drawing.Text.PrivateFontCollection
+        Dim pinnedFont = System.Runtime.InteropServices.GCHandle.Alloc(bytFont, System.Runtime.InteropServices.GCHandleType.Pinned)
         fontCol.AddMemoryFont(System.Runtime.InteropServices.Marshal.UnsafeAddrOfPinnedArrayElement(bytFont, 0), bytFont.Length)
         Dim MyFont = New System.Drawing.Font(fontCol.Families(0), 9, FontStyle.Regular, GraphicsUnit.Point)
+        pinnedFont.Free()
 
     End Sub
 
@@ -806,7 +808,7 @@ Partial Public Class LoginForm1
     End Sub
 
     Private Sub LoginForm1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        If apprunning = True Then
+        If apprunning = 1 AndAlso OK.Text <> "&Start Monitor" Then
             Me.WindowState = FormWindowState.Minimized
             e.Cancel = True
         End If

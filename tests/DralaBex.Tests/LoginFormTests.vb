@@ -204,6 +204,10 @@ Public Class LoginFormTests
         Feed("1 COLA                1.50")
         WaitFor(Function() Form.LiveData.Text.Contains("1 COLA                1.50"))
         Assert.DoesNotContain("SHORT LINE", Form.LiveData.Text)
+        'A line longer than a read arrives in several reads, and shows whole
+        Dim longLine As String = String.Concat(Enumerable.Repeat("1 COLA 1.50 ", 30))
+        Feed(longLine)
+        WaitFor(Function() Form.LiveData.Text.Contains(longLine & vbCrLf))
 
         Till.Stop()
         Till = New TillStub.TillStub("DEMO", "secret")
@@ -245,12 +249,16 @@ Public Class LoginFormTests
         Start("DEMO")
         StartMonitoring()
         Using listener As UdpClient = Dvr()
-            Form.CurrSymbol.Text = "$"
             Dim expect = Sub(line As String, dvrLine As String)
                              Feed(line)
                              WaitFor(Function() Form.DVRTXT.Text.EndsWith(dvrLine & vbCrLf))
                          End Sub
+            'Hide Currency Symbol with no symbol hides nothing, and a line of one long word keeps the journal going
+            Form.DitchCurrency.Checked = True
             expect("TUESDAY 15 DECEMBER 2026 14:05", "TUE 15 DEC      2026")
+            Feed(StrDup(24, "-"c))
+            Form.DitchCurrency.Checked = False
+            Form.CurrSymbol.Text = "$"
             expect("SALE FINALISED        14:07  #0042", "SALE FINALISED      ")
             expect("       CHECK PICKUP COUNT:        3", "CHECK COUNT        3")
             expect("MODE CHANGE, MANAGER MODE ON", "MANAGER MODE ON     ")
@@ -269,6 +277,7 @@ Public Class LoginFormTests
                         Return datagram.EndsWith("CHECK VAL      12.50" & vbCrLf)
                     End Function)
             Assert.Equal("TILL1" & "1 CHEESE BURGER 5.99" & "1 CHEESE BURGER DELU" & "CHECK VAL     $12.50" & "CHECK VAL      12.50" & vbCrLf, datagram)
+            Assert.DoesNotContain("Till Disconnection", Form.LiveData.Text)
         End Using
     End Sub
 
@@ -276,6 +285,10 @@ Public Class LoginFormTests
     Public Sub ExitStopsMonitoringAndClosesTheWindow()
         Start("DEMO")
         StartMonitoring()
+        'Closing the window while monitoring only minimises it
+        Form.Close()
+        Assert.False(Form.IsDisposed)
+        WaitFor(Function() Form.WindowState = FormWindowState.Minimized)
         Form.Cancel.PerformClick()
         Assert.True(Form.IsDisposed)
         Assert.False(Monitor().IsAlive)
