@@ -166,11 +166,7 @@ Partial Public Class LoginForm1
 
                         Dim tmpresp As [String] = responseData.Substring(0, index)
 
-                        If index = responseData.Length() Then
-                            responseData = ""
-                        Else
-                            responseData = responseData.Substring(index + 1)
-                        End If
+                        responseData = responseData.Substring(index + 1)
 
                         tmpresp = tmpresp.Replace(ControlChars.Cr, "")
 
