@@ -112,7 +112,7 @@ Partial Public Class LoginForm1
         'Show message on EPOS and connect
         SetTextBTN("&Stop Monitoring")
         Connect(EPOS_IP.Text, "data.xml?<GETJOURNAL>" & ControlChars.Lf & ControlChars.Cr)
-        Dim episode As String = GetTextBTN("")
+        GetTextBTN("")
 
         'Monitor until stop signal
         While apprunning = 1
